@@ -16,7 +16,7 @@ Dim row As Row
 
 Dim dt As foxtable.DataTable
 
- Functions.Execute("huitu",tb) 
+ Functions.Execute("刷新表格",tb) 
 
 '列宽
 tb.SetColVisibleWidth("项目|150|合计|120")                          ''设置表格的样式
@@ -245,7 +245,7 @@ tb.DataSource = dtb.BuildDataSource
 
 tb.SetColVisibleWidth("select|60|freeName|100|Startdate|110|Enddate|110|shuliang|80|Price|80|xiaoji|100|Unit|60|beizhu|60")
 tb.allowedit=True
- Functions.Execute("TableDrow",tb.Name) 
+ Functions.Execute("设置表格样式",tb.Name) 
 tb.AllowDragColumn=false
 tb.Cols("Startdate").UsetBuildInEditor=True
 tb.Cols("Enddate").UsetBuildInEditor=True
@@ -321,7 +321,7 @@ rt("rentID") = dr("rentID")
 rt("addDate") = dr("addDate")
 rt("ChargeType") = dr("ChargeType")
 rt("opType") = dr("ChargeType")
-rt("Houston") = dr("IsHouston")
+rt("IsHouston") = dr("IsHouston")
 ' The bill total is the sum of xiaoji over all detail rows that share this serial, so refunds
 ' stored as negatives reduce it.
 rt("heji") =dt.Compute("sum(xiaoji)","Serial = '"&dr("Serial")&"'")
@@ -359,7 +359,7 @@ Dim Tb As Table=Tables(e.Form.Name & "_ChTable")
 Tb.DataTable.DataRows.Clear(TRUE)
 ' A fresh serial is drawn each time the list is rebuilt, so every generated bill has its own
 ' number.
-e.Form.Controls("流水号").Value=functions.Execute("_Serial" )
+e.Form.Controls("流水号").Value=functions.Execute("自动排号" )
 Dim drs As New  List(Of DataRow)
 ' Only fee items in use are listed, and deposit-mode items are left out because deposits are
 ' charged and refunded through their own handlers.
@@ -418,9 +418,9 @@ If dtb.Current IsNot Nothing Then
       
             drs.add(dtb.Current.DataRow)
             
-           ' Room deletion is passed as a list because deleRoomData is also called with all rooms
+           ' Room deletion is passed as a list because 删除应收 is also called with all rooms
            ' of a floor.
-           Functions.Execute("deleRoomData",drs)
+           Functions.Execute("删除应收",drs)
 
 End if
 
@@ -495,7 +495,7 @@ Vars.Var("btnON")="btn_t基础设置_4"
 Dim btn As WinForm.Button
 btn=e.Form.Controls("where")
 btn.PerformClick
- Functions.Execute("_ListView","基础设置")
+ Functions.Execute("更新导航列表","基础设置")
 Forms("分区管理").open()
 End Sub
 Public  Sub AuKAoTZ7U2lzsgI3C(ByVal e As Foxtable.ControlEventArgs)
@@ -690,7 +690,7 @@ Public  Sub ANa4bYH7ZBivm6Vok(ByVal e As Foxtable.FormEventArgs)
 Dim r As Row=Tables("工作主窗口_ChTable").Current 
 Dim tb As Table = Tables(e.Form.Name & "_Table1")
 tb.AllowResizeRow=False
- Functions.Execute("TableDrow",tb.Name) 
+ Functions.Execute("设置表格样式",tb.Name) 
 ' Shows the history of the fee row chosen in the main window's charge grid, newest first.
 tb.Filter = "roomID = "&r("roomID")&" and freeID = "&r("freeID")
 tb.Sort="ID DESC"
@@ -709,7 +709,7 @@ e.Form.Close
 End Sub
 Public  Sub AUBwuraPuLeu1jsQw(ByVal e As Foxtable.FormEventArgs)
 Dim tb As Table=Tables(e.Form.Name & "_Table1")
- Functions.Execute("TableDrow",tb.Name) 
+ Functions.Execute("设置表格样式",tb.Name) 
 End Sub
 Public  Sub AwRMLpwpVyayqbpCh(ByVal e As Foxtable.ControlEventArgs)
 e.Form.Controls("TJ_标题").Text="按收费项目统计收费情况"
@@ -805,7 +805,7 @@ Vars.Var("btnON")="btn_t基础设置_4"
 Dim btn As WinForm.Button
 btn=e.Form.Controls("where")
 btn.PerformClick
-Functions.Execute("_ListView","基础设置")
+Functions.Execute("更新导航列表","基础设置")
 Forms("房间管理").open()
 End Sub
 Public  Sub AyI9lzt4rMg279av7(ByVal e As Foxtable.ControlEventArgs)
@@ -869,7 +869,7 @@ Dim dr as DataRow=Datatables("YF_room").Find("ID = "&Vars.Var("roomID"))
 Dim dr1 as DataRow=Datatables("YF_rent").Find("ID = "&Vars.Var("rentID"))
 Dim dr2 as DataRow=Datatables("YF_roomFree").Find("roomID = "&Vars.Var("roomID") & "and freeName = '押金' ")
 row=dt.AddNew
-row("Serial")=Functions.Execute("_Serial" )
+row("Serial")=Functions.Execute("自动排号" )
 row("roomID")=dr("ID")
 row("rentID")=dr1("ID")
 row("freeType")=dr2("freeMode")
@@ -904,13 +904,23 @@ btn=e.Form.Controls("where")
 btn.PerformClick()
 End Sub
 Public  Sub A8th2lbSvlUnAmJsy(ByVal e As Foxtable.ControlEventArgs)
-
+Tables(e.Form.Name & "_Table_Top").Current("Serial")=Functions.Execute("自动排号")
+End Sub
+Public  Sub AQ3wHr7nXe5TbKz2M(ByVal e As Foxtable.ControlEventArgs)
+Dim tab As WinForm.TabControl
+tab=e.Form.Controls("TabControl1")
+tab.SelectedIndex=Vars.Var("wh")
+For Each c As WinForm.Control In e.Form.Controls
+If c.Name.StartsWith("btn_t") Then
+c.ForeColor=IIf(c.Name=Vars.Var("btnON"),Color.Red,Color.Black)
+End If
+Next
 End Sub
 Public  Sub AMakDhYrlvxyT1AiC(ByVal e As Foxtable.ControlEventArgs)
 Functions.Execute("PrintTable",Tables(e.Form.Name & "_Table_流水表"),Vars.Var("formTitle"))
 End Sub
 Public  Sub AiBhOrrF6LgV3EUYz(ByVal e As Foxtable.FormEventArgs)
-Functions.Execute("TableDrow","YF_floor")
+Functions.Execute("设置表格样式","YF_floor")
 End Sub
 Public  Sub AtI5GL7kQDvM8TpJC(ByVal e As Foxtable.ControlEventArgs)
 Dim dtb As Table=Tables(e.Form.Name & "_Table_房屋")
@@ -1038,7 +1048,7 @@ btn=e.Form.Controls("free_刷新")
 End Sub
 Public  Sub AYGVIwyKxUdiNvbnc(ByVal e As Foxtable.FormEventArgs)
 Dim tb As Table = Tables(e.Form.Name & "_Table1")
- Functions.Execute("TableDrow",tb.Name) 
+ Functions.Execute("设置表格样式",tb.Name) 
 tb.Filter="rentState = '在租'"
 End Sub
 Public  Sub A8KhCetp1WiTpYqWv(ByVal e As Foxtable.ControlEventArgs)
@@ -1053,7 +1063,12 @@ p.File="http://www.vendor.example"
 p.Start
 End Sub
 Public  Sub Axltgu9swWytDV864(ByVal e As Foxtable.ControlEventArgs)
- Functions.Execute("_ListView","基础设置")
+Vars.Var("wh")=4
+Vars.Var("btnON")="btn_t基础设置_4"
+Dim btn As WinForm.Button
+btn=e.Form.Controls("where")
+btn.PerformClick
+ Functions.Execute("更新导航列表","基础设置")
 End Sub
 Public  Sub AtTvTWvVGmFSqVXbP(ByVal e As Foxtable.ControlEventArgs)
 Dim tbs As Table=Tables("YF_yibiao")
@@ -1101,10 +1116,10 @@ e.Form.Close
 End Sub
 Public  Sub AS5UYGAQWNr925p1Z(ByVal e As Foxtable.FormEventArgs)
 Dim tb As Table = Tables(e.Form.Name & "_Table_房屋")
- Functions.Execute("TableDrow",tb.Name) 
+ Functions.Execute("设置表格样式",tb.Name) 
 
 Dim tb1 As Table = Tables(e.Form.Name & "_Table1")
- Functions.Execute("TableDrow",tb1.Name) 
+ Functions.Execute("设置表格样式",tb1.Name) 
 
 Dim btn As WinForm.Button
 btn=e.Form.Controls("btn_刷新")
@@ -1236,7 +1251,7 @@ If tb.Current IsNot Nothing Then
 		' The floor's rooms go through the same cleanup used for single room deletion before the
 		' floor row itself is deleted and saved.
 		drs=DataTables("YF_room").Select("floorID = "&tb.Current("ID"))
-		Functions.Execute("deleRoomData",drs)
+		Functions.Execute("删除应收",drs)
 		tb.Current.Delete
 		tb.DataTable.Save
 	End if
@@ -1387,7 +1402,7 @@ With bd
 				   .AddDef("heji",GetType(Double),"","合计金额")
     		.AddDef("payment",GetType(String),"","收款方式")
     				
-    		.AddDef("Houston",GetType(Boolean),"","是否入账")
+    		.AddDef("IsHouston",GetType(Boolean),"","是否入账")
     
 				    .AddDef("isCheckout",GetType(Boolean),"","是否结账")
     
@@ -1407,9 +1422,9 @@ With bd
   Tb.Sort="addDate DESC,Serial DESC"
     
     
-    		Tb.SetColVisibleWidth("Serial|100|addDate|100|ChargeType|100|opType|100|payment|100|heji|120|State|100|Houston|80|print|100")
+    		Tb.SetColVisibleWidth("Serial|100|addDate|100|ChargeType|100|opType|100|payment|100|heji|120|State|100|IsHouston|80|print|100")
     			Tb.AllowEdit=TRUE
-    			  	functions.Execute("TableDrow",tb.Name ) 
+    			  	functions.Execute("设置表格样式",tb.Name ) 
     	Tb.Cols("payment").ComboList="现金|微信|支付宝|转账"
    
     Tb.Cols("addDate").UsetBuildInEditor=True
@@ -1420,7 +1435,7 @@ With bd
     	tb.GrandTotal=True
     	
    
-    Functions.Execute("TableDrow",e.Form.Name &"_freeTable")
+    Functions.Execute("设置表格样式",e.Form.Name &"_freeTable")
 End Sub
 Public  Sub AJ14Vslb5zaMAFUIO(ByVal e As Foxtable.FormEventArgs)
 Dim btn As WinForm.Button
@@ -1443,7 +1458,7 @@ Vars.Var("btnON")="btn_t报表统计_3"
 Dim btn As WinForm.Button
 btn=e.Form.Controls("where")
    btn.PerformClick()
- Functions.Execute("_ListView","报表统计")
+ Functions.Execute("更新导航列表","报表统计")
 End Sub
 Public  Sub APv3fnHgSAGv2imwq(ByVal e As Foxtable.ControlEventArgs)
 Dim a As DialogResult
@@ -1474,7 +1489,7 @@ db.Save
 MessageBox.Show("客户续住成功!")
 End Sub
 Public  Sub AJ5c2zXlQ7ogpXCan(ByVal e As Foxtable.ControlEventArgs)
-DataTables("费用设置").RejectChanges
+DataTables("YF_setFree").RejectChanges
 e.Form.Close
 End Sub
 Public  Sub Af4X83Ej5urMcVHne(ByVal e As Foxtable.ControlEventArgs)
@@ -1534,7 +1549,7 @@ ElseIf Connections(cnName).SourceType = 2 Then 'SQL Server
 	jtb.Filter = "YF_ChargeDetails.addDate >= '"&DATE12 &"' and YF_ChargeDetails.addDate <= '"&date13 &"'"
 End If 
 tb.Fill(jtb.BuildSql, cnName, TRUE)   
-Functions.Execute("TableDrow",tb.Name )
+Functions.Execute("设置表格样式",tb.Name )
 tb.AutoSizeCols(10)
 tb = Nothing
 End Sub

@@ -2,6 +2,12 @@ Option Compare Text
 Imports Foxtable
 
 Public Module UserCode
+    Public Sub AfterOpenProject()
+        初始化表格事件()
+        Forms("工作主窗口").Open()
+        Functions.Execute("设置通知公告列表框")
+    End Sub
+
     Public Sub 初始化表格事件()
         For Each dt As Foxtable.DataTable In DataTables
             dt.GlobalHandler.BeforeShowContextMenu = True

@@ -30,7 +30,7 @@ Public Sub Click(ByVal e As RowColEventArgs)
 			
 			result = MessageBox.Show(message,"提示",MessageBoxButtons.YesNo,MessageBoxIcon.Question)
 			If result = DialogResult.Yes Then
-				e.Row("Houston") = Not e.Row("Houston")
+				e.Row("IsHouston") = Not e.Row("IsHouston")
 			End If
 			
 		Case "isCheckout"

@@ -1,0 +1,107 @@
+Imports System.IO
+Imports System.Reflection
+Imports Foxtable
+
+' Opens the project on a fresh data file and answers its dialogs as a person would.
+Public Module Helper
+    Public ReadOnly Messages As New List(Of String)
+    Private ReadOnly Answers As New Queue(Of DialogResult)
+    Private Ticker As Timer
+
+    Public Sub Start()
+        Messages.Clear()
+        Answers.Clear()
+        OpenProject(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "Project"), Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".db"))
+        If Ticker Is Nothing Then
+            Ticker = New Timer With {.Interval = 30}
+            AddHandler Ticker.Tick, AddressOf Answer
+            Ticker.Start()
+        End If
+    End Sub
+
+    ' Queues the buttons to press in the next message boxes; an unqueued box gets OK.
+    Public Sub Reply(ByVal ParamArray buttons As DialogResult())
+        Array.ForEach(buttons, AddressOf Answers.Enqueue)
+    End Sub
+
+    Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
+                Messages.Add(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+                f.DialogResult = If(Answers.Count > 0, Answers.Dequeue(), DialogResult.OK)
+            ElseIf TypeOf f Is PrintPreviewDialog AndAlso f.Visible Then
+                Messages.Add("preview")
+                f.Close()
+            End If
+        Next
+    End Sub
+
+    Public Function Ctl(ByVal form As String, ByVal name As String) As Object
+        Return Forms(form).Controls(name)
+    End Function
+
+    Public Sub Press(ByVal form As String, ByVal button As String)
+        Ctl(form, button).PerformClick()
+    End Sub
+
+    ' Raises a real control event through its protected On… method.
+    Public Sub Raise(ByVal target As Object, ByVal method As String, ByVal ParamArray args As Object())
+        target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, args)
+    End Sub
+
+    Public Sub ClickCell(ByVal table As String, ByVal row As Integer, ByVal col As String, Optional ByVal method As String = "OnCellClick")
+        Dim g = Tables(table).Grid
+        Raise(g, method, New DataGridViewCellEventArgs(g.Columns(col).Index, row))
+    End Sub
+
+    Public Function Rows(ByVal table As String, Optional ByVal filter As String = "") As List(Of Foxtable.DataRow)
+        Return DataTables(table).Select(filter)
+    End Function
+
+    ' Adds a floor with one room through 分区管理 and 房间管理, as the user does.
+    Public Function AddRoom(Optional ByVal floor As String = "一楼", Optional ByVal room As String = "101") As Foxtable.DataRow
+        If Rows("YF_floor", "floorName = '" & floor & "'").Count = 0 Then
+            Forms("分区管理").Open()
+            Press("分区管理", "btn_新增")
+            Tables("YF_floor").Current("floorName") = floor
+            Press("分区管理", "btn_保存")
+            Forms("分区管理").Close()
+        End If
+        Forms("房间管理").Open()
+        Press("房间管理", "btn_新增")
+        Dim r As Foxtable.DataRow = Tables("YF_room").Current.DataRow
+        r("floorID") = Rows("YF_floor", "floorName = '" & floor & "'")(0)("ID")
+        r("roomName") = room
+        r("roomArea") = 20
+        r("roomType") = "单间"
+        Press("房间管理", "btn_保存")
+        Forms("房间管理").Close()
+        Return r
+    End Function
+
+    ' Checks in a tenant to the room through the 出租管理 page.
+    Public Function CheckIn(ByVal room As Foxtable.DataRow, Optional ByVal name As String = "张三") As Foxtable.DataRow
+        Press("工作主窗口", "btn_t出租管理_2")
+        Press("工作主窗口", "sxTree")
+        Dim tv = Ctl("工作主窗口", "TreeView1")
+        For i As Integer = 0 To tv.Nodes.Count - 1
+            For j As Integer = 0 To tv.Nodes(i).Nodes.Count - 1
+                If tv.Nodes(i).Nodes(j).Name = CStr(room("ID")) Then tv.SelectedNode = tv.Nodes(i).Nodes(j)
+            Next
+        Next
+        Ctl("工作主窗口", "rent_custName").Value = name
+        Ctl("工作主窗口", "rent_Tell").Value = "13800000000"
+        Ctl("工作主窗口", "rent_InDate").Value = New Date(2026, 1, 1)
+        Ctl("工作主窗口", "rent_outDate").Value = New Date(2026, 12, 31)
+        Press("工作主窗口", "合同新建")
+        Return Rows("YF_rent", "roomID = " & room("ID") & " and rentState = '在租'")(0)
+    End Function
+
+    ' Chooses the tenant on the 收费打单 page through 选择住户.
+    Public Sub Choose(ByVal rent As Foxtable.DataRow)
+        Press("工作主窗口", "btn_t收费打单_1")
+        Press("工作主窗口", "btn_选择住户")
+        Dim t As Table = Tables("选择住户_Table1")
+        ClickCell(t.Name, t.FindRow(rent), "custName", "OnCellDoubleClick")
+    End Sub
+End Module
