@@ -7,11 +7,18 @@ Public Module Helper
     Public ReadOnly Messages As New List(Of String)
     Private ReadOnly Answers As New Queue(Of DialogResult)
     Private Ticker As Timer
+    Private DataFile As String
 
     Public Sub Start()
+        DataFile = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".db")
+        Reopen()
+    End Sub
+
+    ' Opens the project again on the same data file, as a new start does.
+    Public Sub Reopen()
         Messages.Clear()
         Answers.Clear()
-        OpenProject(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "Project"), Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".db"))
+        OpenProject(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "Project"), DataFile)
         If Ticker Is Nothing Then
             Ticker = New Timer With {.Interval = 30}
             AddHandler Ticker.Tick, AddressOf Answer

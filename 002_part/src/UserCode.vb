@@ -1087,6 +1087,7 @@ End Sub
 Public  Sub AXeGeRDEyGVotKin7(ByVal e As Foxtable.ControlEventArgs)
 Dim row as Row
 Dim row1 As Row = Tables("YF_room").AddNew
+If row1 Is Nothing Then Exit Sub
 Dim dtb As List(Of DataRow)= DataTables("YF_setFree").Select("IsOK = 1")
 For Each Rows As DataRow In dtb
 ' A new room gets one fee row per enabled fee template, copying its price, unit, mode and cycle.

@@ -15,9 +15,8 @@ Public Module UserCode
 
 
     Public Sub BeforeAddDataRow(ByVal e As Foxtable.DataRowEventArgs)
-        ' The count excludes the row being added, so adding still succeeds at 100 rows, and the
-        ' table can reach 101.
-        If e.DataTable.DataRows.Count > 100 Then
+        ' The count excludes the row being added, so the 101st room is refused.
+        If e.DataTable.DataRows.Count >= 100 Then
             e.Cancel = True
             MessageBox.Show("房间数量不可以大于100!" & vbCrLf & "如果您需要管理更多房间,请联系客服,使用专业版!", "提示", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End If

@@ -61,7 +61,7 @@ Namespace Foxtable
 
         Friend Sub Load(ByVal cn As Connection, ByVal sql As String)
             Adapter = cn.Adapter(sql)
-            Dim builder As New Mono.Data.Sqlite.SqliteCommandBuilder(Adapter)
+            Dim builder As New Mono.Data.Sqlite.SqliteCommandBuilder(Adapter) With {.ConflictOption = D.ConflictOption.OverwriteChanges}
             Base.BeginLoadData()
             Adapter.Fill(Base)
             Base.EndLoadData()
@@ -74,11 +74,11 @@ Namespace Foxtable
             Fire(name, New DataColEventArgs(Me, New DataCol(e.Column), Wrap(e.Row), Nz(e.ProposedValue)))
         End Sub
 
-        Friend Sub Fire(ByVal name As String, ByVal e As Object)
+        Friend Sub Fire(ByVal evt As String, ByVal e As Object)
             Dim parts As String() = PartsOf("DataTable", Name)
             If parts.Length = 0 Then parts = PartsOf("Table", Name)
-            FireParts(parts, name, e)
-            If name = "DataRowAdding" AndAlso GlobalHandler.DataRowAdding Then FireParts({GlobalPart}, name, e)
+            FireParts(parts, evt, e)
+            If evt = "DataRowAdding" AndAlso GlobalHandler.DataRowAdding Then FireParts({GlobalPart}, evt, e)
         End Sub
 
         Friend Function Wrap(ByVal r As D.DataRow) As DataRow

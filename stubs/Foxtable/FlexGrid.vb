@@ -66,9 +66,12 @@ Namespace C1.Win.C1FlexGrid
         Friend Widths As New Dictionary(Of String, Integer)
         Friend ColFlags As New Dictionary(Of String, Dictionary(Of String, Object))
         Friend ReadOnly CellStyles As New Dictionary(Of Point, CellStyle)
+        Public ReadOnly DrawnTexts As New Dictionary(Of Point, String)
 
         Public Sub New()
             Size = New Size(640, 220)
+            AllowUserToAddRows = False
+            AllowUserToDeleteRows = False
             ContextMenuStrip = New ContextMenuStrip
             ContextMenuStrip.Items.Add("复制", Nothing, Sub() If CurrentCell IsNot Nothing Then Clipboard.SetText(CStr(CurrentCell.FormattedValue)))
             AddHandler ContextMenuStrip.Opening, Sub(s, e)
@@ -120,6 +123,7 @@ Namespace C1.Win.C1FlexGrid
             If d.Drawing Then
                 e.Handled = True
             ElseIf d.Text <> text Then
+                DrawnTexts(New Point(e.ColumnIndex, e.RowIndex)) = d.Text
                 e.Paint(e.ClipBounds, DataGridViewPaintParts.Background Or DataGridViewPaintParts.Border Or DataGridViewPaintParts.SelectionBackground)
                 TextRenderer.DrawText(e.Graphics, d.Text, e.CellStyle.Font, e.CellBounds, e.CellStyle.ForeColor, TextFormatFlags.VerticalCenter)
                 e.Handled = True

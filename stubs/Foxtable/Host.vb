@@ -228,8 +228,9 @@ Namespace Foxtable
     Public Class Process
         Public Property File As String
 
+        ' Hands the address to the desktop's opener, as the system shell would.
         Public Sub Start()
-            System.Diagnostics.Process.Start(File)
+            System.Diagnostics.Process.Start("xdg-open", File)
         End Sub
     End Class
 

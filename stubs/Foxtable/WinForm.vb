@@ -134,10 +134,17 @@ Namespace Foxtable.WinForm
             BaseForm.Controls.Add(root)
             AddChildren(Def, root, True)
             AddHandler BaseForm.FormClosed, AddressOf Closed
+            For Each c As Control In All.Values.Where(Function(x) TypeOf x.Base Is C1.Win.C1FlexGrid.C1FlexGrid).ToList()
+                Dim t As Table = CType(c.Base, C1.Win.C1FlexGrid.C1FlexGrid).Table
+                t.Fire("CurrentChanged", New TableEventArgs(t))
+            Next
         End Sub
 
         Private Sub Closed(ByVal sender As Object, ByVal e As EventArgs)
             FireForm("AfterClose")
+            For Each c As Control In All.Values.Where(Function(x) TypeOf x.Base Is C1.Win.C1FlexGrid.C1FlexGrid).ToList()
+                c.Base.Parent.Controls.Remove(c.Base)
+            Next
             BaseForm = Nothing
             If Name = MainFormName Then DataTables.SaveAll()
             If DropDownBox IsNot Nothing Then
