@@ -83,6 +83,7 @@ Public Module Helper
         r("roomType") = "单间"
         Press("房间管理", "btn_保存")
         Forms("房间管理").Close()
+        Messages.Clear()
         Return r
     End Function
 
@@ -101,6 +102,7 @@ Public Module Helper
         Ctl("工作主窗口", "rent_InDate").Value = New Date(2026, 1, 1)
         Ctl("工作主窗口", "rent_outDate").Value = New Date(2026, 12, 31)
         Press("工作主窗口", "合同新建")
+        Messages.Clear()
         Return Rows("YF_rent", "roomID = " & room("ID") & " and rentState = '在租'")(0)
     End Function
 
