@@ -113,4 +113,30 @@ Public Module Helper
         Dim t As Table = Tables("选择住户_Table1")
         ClickCell(t.Name, t.FindRow(rent), "custName", "OnCellDoubleClick")
     End Sub
+
+    ' Picks the printer and turns the preview off in 打印设置, as a person would before printing.
+    Public Sub PrintStraight()
+        Forms("打印设置").Open()
+        Ctl("打印设置", "opToprint").Checked = False
+        Forms("打印设置").Close()
+        Seen.UnionWith(IO.Directory.GetFiles(PdfDir))
+    End Sub
+
+    Private ReadOnly PdfDir As String = If(Environment.GetEnvironmentVariable("PDF_DIR"), "/tmp/pdf")
+    Private ReadOnly Seen As New HashSet(Of String)
+
+    ' Waits for the next PDF the printer stand-in writes and reads its text back.
+    Public Function Printed() As String
+        For i As Integer = 1 To 100
+            Dim f As String = IO.Directory.GetFiles(PdfDir).FirstOrDefault(Function(x) Not Seen.Contains(x))
+            If f IsNot Nothing Then
+                Threading.Thread.Sleep(300)
+                Seen.Add(f)
+                Dim p = Diagnostics.Process.Start(New ProcessStartInfo("pdftotext", "-layout " & f & " -") With {.RedirectStandardOutput = True, .UseShellExecute = False})
+                Return p.StandardOutput.ReadToEnd()
+            End If
+            Threading.Thread.Sleep(150)
+        Next
+        Return Nothing
+    End Function
 End Module

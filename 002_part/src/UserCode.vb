@@ -1277,12 +1277,12 @@ Public  Sub AMqx6VYCuXlw77wGB(ByVal e As Foxtable.ControlEventArgs)
 Dim tb As Table = Tables(e.Form.Name & "_Table1")
 Dim txt As WinForm.TextBox = e.Form.Controls("TextBox1")
 
-' The placeholder text counts as empty, so no filter is applied.
+' The placeholder text counts as empty, so only the 在租 filter is applied.
 If txt.Text = "" Or txt.Text = "姓名/电话查找" Then
-	tb.Filter = ""
+	tb.Filter = "rentState = '在租'"
 Else
   	Dim str As String = "'%"&txt.Text.Replace("'","''")&"%'"
-	  tb.Filter = "custName Like "&str &"or Tell Like "&str
+	  tb.Filter = "rentState = '在租' and (custName Like "&str &"or Tell Like "&str &")"
 End If
 End Sub
 Public  Sub AGcd8RDxChmlUalUF(ByVal e As Foxtable.ControlEventArgs)

@@ -265,7 +265,6 @@ Namespace Foxtable
         Public Sub New(ByVal name As String, ByVal table As DataTable)
             Me.Name = name
             Grid.Table = Me
-            Grid.DataSource = Source
             If table IsNot Nothing Then DataTable = table
             AddHandler Source.CurrentChanged, Sub() Fire("CurrentChanged", New TableEventArgs(Me))
             AddHandler Grid.Enter, Sub() LastTable = Me
@@ -279,6 +278,8 @@ Namespace Foxtable
             Set(ByVal value As DataTable)
                 Data = value
                 Source.DataSource = New D.DataView(value.Base)
+                Grid.DataSource = Nothing
+                Grid.DataSource = Source
             End Set
         End Property
 
