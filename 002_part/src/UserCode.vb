@@ -385,9 +385,8 @@ row("chargeCycle")=r("chargeCycle")
 If dr IsNot Nothing Then
  	startDate=dr("Enddate")
 Else
- ' With no earlier charge, the period is counted from the InDate of the current YF_rent row, not
- ' from the rentID in Vars.
- startDate=	Tb2.Current("InDate")
+ ' With no earlier charge, the period is counted from the InDate of the chosen lease.
+ startDate=	Tb2.DataTable.Find("ID = "&Vars.Var("rentID"))("InDate")
  	
 End If         
 ' Example: last Enddate is the last day of month M and chargeCycle is 3. Startdate is day 1 of

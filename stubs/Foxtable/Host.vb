@@ -16,6 +16,7 @@ Namespace Foxtable
         Public User As UserInfo
         Public Syscmd As New SyscmdInfo
         Public ProjectFolder As String
+        Friend DataFile As String
         Friend LastTable As Table
         Friend Project As XmlDocument
         Friend Parts As New Dictionary(Of String, Type)(StringComparer.OrdinalIgnoreCase)
@@ -55,6 +56,7 @@ Namespace Foxtable
             If Forms IsNot Nothing Then Forms.CloseAll()
             ProjectFolder = Path.GetFullPath(folder)
             If dataFile Is Nothing Then dataFile = Path.Combine(ProjectFolder, "Data.db")
+            OO_00oOO.DataFile = dataFile
             Project = New XmlDocument()
             Project.Load(Path.Combine(ProjectFolder, "Project.xml"))
             DataTables = New DataTableCollection
@@ -198,7 +200,7 @@ Namespace Foxtable
             Application.Exit()
         End Sub
 
-        ' Writes the current table's visible rows as tab-separated text, named after the table.
+        ' Writes the current table's visible rows as tab-separated text beside the data file, named after the table.
         Public Sub ExportToExcel()
             Dim t As Table = CurrentTable
             Dim cols As New List(Of String)
@@ -209,7 +211,7 @@ Namespace Foxtable
             For Each r As Row In t.Rows
                 lines.Add(String.Join(vbTab, cols.ConvertAll(Function(c) CStr(r(c)))))
             Next
-            File.WriteAllLines(Path.Combine(ProjectFolder, t.Name & ".xls"), lines)
+            File.WriteAllLines(Path.Combine(Path.GetDirectoryName(DataFile), t.Name & ".xls"), lines)
         End Sub
     End Class
 

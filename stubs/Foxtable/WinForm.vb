@@ -129,7 +129,6 @@ Namespace Foxtable.WinForm
             All.Clear()
             TopLevel.Clear()
             BaseForm = New W.Form With {.Text = If(Def.GetAttribute("Text"), Name), .Size = New Size(Val(Def.GetAttribute("Width")), Val(Def.GetAttribute("Height")))}
-            If Def.GetAttribute("Maximized") = "True" Then BaseForm.WindowState = FormWindowState.Maximized
             Dim root As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .AutoScroll = True}
             BaseForm.Controls.Add(root)
             AddChildren(Def, root, True)
@@ -156,6 +155,7 @@ Namespace Foxtable.WinForm
 
         Private Sub AddChildren(ByVal parent As XmlElement, ByVal container As W.Control, ByVal top As Boolean)
             For Each el As XmlElement In parent.ChildNodes.OfType(Of XmlElement)()
+                If el.Name = "Item" Then Continue For
                 If el.Name = "Page" Then
                     Dim page As New TabPage(el.GetAttribute("Text"))
                     Dim flow As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .AutoScroll = True}
