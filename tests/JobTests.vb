@@ -221,6 +221,7 @@ Public Class JobTests
         Start()
         Forms("打印设置").Open()
         Assert.Equal(93.0, Ctl("打印设置", "Height").Value)
+        Assert.Equal("PDF", Ctl("打印设置", "PrinterName").Value)
         Assert.True(Ctl("打印设置", "opToprint").Checked)
         Ctl("打印设置", "PaperSize").Value = "A4"
         Assert.Equal(297.0, Ctl("打印设置", "Height").Value)

@@ -15,9 +15,9 @@ Public Class LeaseTests
         Ctl("工作主窗口", "tree已租").Checked = True
         Dim tv = Ctl("工作主窗口", "TreeView1")
         Assert.Equal(1, tv.Nodes.Count)
-        Assert.Equal("101", tv.SelectedNode.Text)
+        Assert.Equal(CStr(r101("ID")), tv.SelectedNode.Name)
         Ctl("工作主窗口", "tree未租").Checked = True
-        Assert.Equal("二楼", tv.Nodes(0).Text)
+        Assert.Equal("2", tv.Nodes(0).Name)
         Ctl("工作主窗口", "tree全部").Checked = True
         Assert.Equal(2, tv.Nodes.Count)
     End Sub

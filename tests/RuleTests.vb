@@ -53,4 +53,14 @@ Public Class RuleTests
         Press("工作主窗口", "btn_收费")
         Assert.Equal({New Date(2026, 2, 2), New Date(2026, 3, 1)}, {t.Rows(0)("Startdate"), t.Rows(0)("Enddate")})
     End Sub
+
+    <Fact>
+    Public Sub PreviewReplacesPrintingWhenOn()
+        Start()
+        Choose(CheckIn(AddRoom()))
+        Tables("工作主窗口_ChTable").Rows(0)("select") = True
+        Tables("工作主窗口_ChTable").Rows(0)("xiaoji") = 1000
+        Press("工作主窗口", "btn_收费并打印")
+        Assert.Equal({"收费成功!", "preview"}, Messages)
+    End Sub
 End Class

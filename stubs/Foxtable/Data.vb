@@ -293,6 +293,7 @@ Namespace Foxtable
         End Property
 
         Friend Sub Fire(ByVal name As String, ByVal e As Object)
+            If Form IsNot Nothing AndAlso Not Form.Opened Then Return
             FireParts(PartsOf("Table", Me.Name), name, e)
             If name = "BeforeShowContextMenu" AndAlso Data.GlobalHandler.BeforeShowContextMenu Then FireParts({GlobalPart}, name, e)
         End Sub

@@ -530,12 +530,6 @@ Namespace Foxtable.WinForm
             End Set
         End Property
 
-        Public ReadOnly Property Text As String
-            Get
-                Return Base.Text
-            End Get
-        End Property
-
         Public ReadOnly Property Nodes As TreeNodeCollection
             Get
                 Return New TreeNodeCollection(Base.Nodes)
