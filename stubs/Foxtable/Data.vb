@@ -423,11 +423,15 @@ Namespace Foxtable
         Private Sub ShowCols()
             For Each c As DataGridViewColumn In Grid.Columns
                 c.Visible = VisibleCols Is Nothing OrElse VisibleCols.Contains(c.DataPropertyName)
-                If VisibleCols IsNot Nothing AndAlso c.Visible Then
-                    c.DisplayIndex = Array.IndexOf(VisibleCols, c.DataPropertyName)
-                    c.Width = Grid.Widths(c.DataPropertyName)
-                End If
                 If Data.Base.Columns.Contains(c.DataPropertyName) Then c.HeaderText = Data.Base.Columns(c.DataPropertyName).Caption
+            Next
+            If VisibleCols Is Nothing Then Return
+            For i As Integer = 0 To VisibleCols.Length - 1
+                Dim c As DataGridViewColumn = Grid.Columns(VisibleCols(i))
+                If c IsNot Nothing Then
+                    c.DisplayIndex = i
+                    c.Width = Grid.Widths(VisibleCols(i))
+                End If
             Next
         End Sub
 

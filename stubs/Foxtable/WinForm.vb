@@ -240,6 +240,7 @@ Namespace Foxtable.WinForm
             If el.HasAttribute("Width") Then Base.Width = Val(el.GetAttribute("Width"))
             If el.HasAttribute("Height") Then Base.Height = Val(el.GetAttribute("Height"))
             If el.GetAttribute("Visible") = "False" Then Base.Visible = False
+            If el.GetAttribute("FlowBreak") = "True" Then CType(Base.Parent, FlowLayoutPanel).SetFlowBreak(Base, True)
             If el.GetAttribute("Checked") = "True" Then Checked = True
             If el.HasAttribute("List") Then CallByName(Me, "ComboList", CallType.Let, el.GetAttribute("List"))
             If el.HasAttribute("Value") Then Value = el.GetAttribute("Value")
