@@ -67,11 +67,13 @@ Public Class ChargeTests
         Press("水电抄表", "btn_新增")
         Press("水电抄表", "btn_新增")
         Dim t As Table = Tables("水电抄表_Table1")
+        ClickCell(t.Name, 1, "DeleteRow")
+        Assert.Equal("按住Ctrl键点击删除!", t.Rows(1).DataRow.Base.GetColumnError("DeleteRow"))
+        CtrlClickCell(t.Name, 1, "DeleteRow")
+        Press("水电抄表", "btn_新增")
         t.Rows(0)("dushu1") = 10
         t.Rows(0)("dushu2") = 25
         Assert.Equal(15.0, t.Rows(0)("yongliang"))
-        ClickCell(t.Name, 1, "DeleteRow")
-        Assert.Equal("按住Ctrl键点击删除!", t.Rows(1).DataRow.Base.GetColumnError("DeleteRow"))
         ClickCell(t.Name, 0, "select")
         Assert.False(Forms("水电抄表").Opened)
         Assert.Equal({15.0, "本次:25  上次:10"}, {Fees().Rows(1)("shuliang"), Fees().Rows(1)("beizhu")})

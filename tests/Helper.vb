@@ -61,6 +61,24 @@ Public Module Helper
         Raise(g, method, New DataGridViewCellEventArgs(g.Columns(col).Index, row))
     End Sub
 
+    ' Holds Ctrl down over the table's window while its cell is clicked.
+    Public Sub CtrlClickCell(ByVal table As String, ByVal row As Integer, ByVal col As String)
+        Dim f As Form = Tables(table).Form.BaseForm
+        Xdo("mousemove " & (f.Left + 50) & " " & (f.Top + 50), "keydown Control_L")
+        ClickCell(table, row, col)
+        Xdo("keyup Control_L")
+    End Sub
+
+    Private Sub Xdo(ByVal ParamArray commands As String())
+        For Each c As String In commands
+            Diagnostics.Process.Start("xdotool", c).WaitForExit()
+        Next
+        For i As Integer = 1 To 20
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Next
+    End Sub
+
     Public Function Rows(ByVal table As String, Optional ByVal filter As String = "") As List(Of Foxtable.DataRow)
         Return DataTables(table).Select(filter)
     End Function

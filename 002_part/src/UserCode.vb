@@ -1073,8 +1073,6 @@ Public  Sub AtTvTWvVGmFSqVXbP(ByVal e As Foxtable.ControlEventArgs)
 Dim tbs As Table=Tables("YF_yibiao")
 Dim row1 as Row=Tables("工作主窗口_ChTable").Current
 Dim row as Row=tbs.AddNew
-' Count already includes the row just added, so the first row gets ID 1.
-row("ID")=tbs.DataTable.DataRows.Count
 row("roomID")=row1("roomID")
 row("freeID")=row1("freeID")
 row("rentID")=row1("rentID")
