@@ -426,10 +426,10 @@ Namespace Foxtable
                 If Data.Base.Columns.Contains(c.DataPropertyName) Then c.HeaderText = Data.Base.Columns(c.DataPropertyName).Caption
             Next
             If VisibleCols Is Nothing Then Return
-            For i As Integer = 0 To VisibleCols.Length - 1
+            For i As Integer = VisibleCols.Length - 1 To 0 Step -1
                 Dim c As DataGridViewColumn = Grid.Columns(VisibleCols(i))
                 If c IsNot Nothing Then
-                    c.DisplayIndex = i
+                    c.DisplayIndex = 0
                     c.Width = Grid.Widths(VisibleCols(i))
                 End If
             Next
