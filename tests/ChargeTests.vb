@@ -115,6 +115,12 @@ Public Class BillTests
         Press("工作主窗口", "btn_收费")
     End Sub
 
+    Private Sub ChargeInMarch()
+        Start()
+        Choose(CheckIn(AddRoom()))
+        Ctl("工作主窗口", "收费日期").Value = New Date(2026, 3, 15)
+    End Sub
+
     <Fact>
     Public Sub DepositsCollectRefundAndPrint()
         Start()
@@ -163,9 +169,7 @@ Public Class BillTests
 
     <Fact>
     Public Sub MonthlyReportTotalsTheYear()
-        Start()
-        Choose(CheckIn(AddRoom()))
-        Ctl("工作主窗口", "收费日期").Value = New Date(2026, 3, 15)
+        ChargeInMarch()
         Charge(1000)
         Press("工作主窗口", "btn_t报表统计_3")
         Dim t As Table = Tables("工作主窗口_Table_月份汇总表")
@@ -178,9 +182,7 @@ Public Class BillTests
 
     <Fact>
     Public Sub FeeReportTotalsEachFee()
-        Start()
-        Choose(CheckIn(AddRoom()))
-        Ctl("工作主窗口", "收费日期").Value = New Date(2026, 3, 15)
+        ChargeInMarch()
         Charge(1000, 30)
         Press("工作主窗口", "btn_t报表统计_3")
         Press("工作主窗口", "TJ_按项目统计")

@@ -57,6 +57,14 @@ Namespace Foxtable
             Me.Base = base
             AddHandler base.ColumnChanging, Sub(s, e) FireCol("DataColChanging", e)
             AddHandler base.ColumnChanged, Sub(s, e) FireCol("DataColChanged", e)
+            LogicalDefaults()
+        End Sub
+
+        ' Logical columns start out False on new rows, never null.
+        Private Sub LogicalDefaults()
+            For Each c As D.DataColumn In Base.Columns
+                If c.DataType Is GetType(Boolean) Then c.DefaultValue = False
+            Next
         End Sub
 
         Friend Sub Load(ByVal cn As Connection, ByVal sql As String)
@@ -65,9 +73,7 @@ Namespace Foxtable
             Base.BeginLoadData()
             Adapter.Fill(Base)
             Base.EndLoadData()
-            For Each c As D.DataColumn In Base.Columns
-                If c.DataType Is GetType(Boolean) Then c.DefaultValue = False
-            Next
+            LogicalDefaults()
         End Sub
 
         Private Sub FireCol(ByVal name As String, ByVal e As D.DataColumnChangeEventArgs)
@@ -489,9 +495,13 @@ Namespace Foxtable
             End Get
         End Property
 
+        Private Function Flag(ByVal key As String, ByVal unset As Object) As Object
+            Return If(Flags.ContainsKey(key), Flags(key), unset)
+        End Function
+
         Public Property TextAlign As TextAlignEnum
             Get
-                Return If(Flags.ContainsKey("TextAlign"), Flags("TextAlign"), TextAlignEnum.Default)
+                Return Flag("TextAlign", TextAlignEnum.Default)
             End Get
             Set(ByVal value As TextAlignEnum)
                 Flags("TextAlign") = value
@@ -500,7 +510,7 @@ Namespace Foxtable
 
         Public Property TextAlignFixed As TextAlignEnum
             Get
-                Return If(Flags.ContainsKey("TextAlignFixed"), Flags("TextAlignFixed"), TextAlignEnum.Default)
+                Return Flag("TextAlignFixed", TextAlignEnum.Default)
             End Get
             Set(ByVal value As TextAlignEnum)
                 Flags("TextAlignFixed") = value
@@ -509,7 +519,7 @@ Namespace Foxtable
 
         Public Property UsetBuildInEditor As Boolean
             Get
-                Return Flags.ContainsKey("UsetBuildInEditor") AndAlso Flags("UsetBuildInEditor")
+                Return Flag("UsetBuildInEditor", False)
             End Get
             Set(ByVal value As Boolean)
                 Flags("UsetBuildInEditor") = value
@@ -518,7 +528,7 @@ Namespace Foxtable
 
         Public Property ComboList As String
             Get
-                Return If(Flags.ContainsKey("ComboList"), Flags("ComboList"), Nothing)
+                Return Flag("ComboList", Nothing)
             End Get
             Set(ByVal value As String)
                 Flags("ComboList") = value
@@ -527,7 +537,7 @@ Namespace Foxtable
 
         Public Property GrandTotal As Boolean
             Get
-                Return Flags.ContainsKey("GrandTotal") AndAlso Flags("GrandTotal")
+                Return Flag("GrandTotal", False)
             End Get
             Set(ByVal value As Boolean)
                 Flags("GrandTotal") = value
@@ -597,9 +607,7 @@ Namespace Foxtable
         Public Function BuildDataSource() As DataTable
             Dim t As New D.DataTable(Name)
             For Each c As D.DataColumn In Cols
-                Dim n As New D.DataColumn(c.ColumnName, c.DataType, c.Expression) With {.Caption = c.Caption}
-                If n.DataType Is GetType(Boolean) Then n.DefaultValue = False
-                t.Columns.Add(n)
+                t.Columns.Add(New D.DataColumn(c.ColumnName, c.DataType, c.Expression) With {.Caption = c.Caption})
             Next
             Return New DataTable(Name, t)
         End Function

@@ -133,16 +133,21 @@ Namespace Foxtable.WinForm
             BaseForm.Controls.Add(root)
             AddChildren(Def, root, True)
             AddHandler BaseForm.FormClosed, AddressOf Closed
-            For Each c As Control In All.Values.Where(Function(x) TypeOf x.Base Is C1.Win.C1FlexGrid.C1FlexGrid).ToList()
-                Dim t As Table = CType(c.Base, C1.Win.C1FlexGrid.C1FlexGrid).Table
-                t.Fire("CurrentChanged", New TableEventArgs(t))
+            For Each g As C1.Win.C1FlexGrid.C1FlexGrid In Grids
+                g.Table.Fire("CurrentChanged", New TableEventArgs(g.Table))
             Next
         End Sub
 
+        Private ReadOnly Property Grids As List(Of C1.Win.C1FlexGrid.C1FlexGrid)
+            Get
+                Return All.Values.Select(Function(c) c.Base).OfType(Of C1.Win.C1FlexGrid.C1FlexGrid).ToList()
+            End Get
+        End Property
+
         Private Sub Closed(ByVal sender As Object, ByVal e As EventArgs)
             FireForm("AfterClose")
-            For Each c As Control In All.Values.Where(Function(x) TypeOf x.Base Is C1.Win.C1FlexGrid.C1FlexGrid).ToList()
-                c.Base.Parent.Controls.Remove(c.Base)
+            For Each g As C1.Win.C1FlexGrid.C1FlexGrid In Grids
+                g.Parent.Controls.Remove(g)
             Next
             BaseForm = Nothing
             If Name = MainFormName Then DataTables.SaveAll()
