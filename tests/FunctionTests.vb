@@ -6,9 +6,10 @@ Public Class FunctionTests
     Public Sub TableStyleCentresColumns()
         Start()
         Forms("费用设置").Open()
-        Dim t As Table = Tables("费用设置_Table1")
-        Assert.True(t.Cols.All(Function(c) c.TextAlign = TextAlignEnum.Center))
-        Assert.Equal(Color.AliceBlue, t.Grid.Styles("Fixed").BackColor)
+        Dim b As Bitmap = Painted(Tables("费用设置_Table1").Grid)
+        Dim r As Rectangle = Tables("费用设置_Table1").Grid.GetCellDisplayRectangle(1, 0, False)
+        Assert.True(Enumerable.Range(2, 20).All(Function(x) b.GetPixel(r.X + x, r.Y + r.Height \ 2).ToArgb() = Color.NavajoWhite.ToArgb()))
+        Assert.Equal({Color.AliceBlue.ToArgb(), Color.White.ToArgb()}, {b.GetPixel(r.X + 2, 2).ToArgb(), b.GetPixel(2, b.Height - 30).ToArgb()})
     End Sub
 
     <Fact>

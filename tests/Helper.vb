@@ -61,13 +61,25 @@ Public Module Helper
         Raise(g, method, New DataGridViewCellEventArgs(g.Columns(col).Index, row))
     End Sub
 
-    ' Holds Ctrl down over the table's window while its cell is clicked.
-    Public Sub CtrlClickCell(ByVal table As String, ByVal row As Integer, ByVal col As String)
-        Dim f As Form = Tables(table).Form.BaseForm
-        Xdo("mousemove " & (f.Left + 50) & " " & (f.Top + 50), "keydown Control_L")
-        ClickCell(table, row, col)
+    ' Clicks the cell with the mouse, holding Ctrl down when asked.
+    Public Sub MouseClick(ByVal table As String, ByVal row As Integer, ByVal col As String, Optional ByVal ctrl As Boolean = False)
+        Dim g = Tables(table).Grid
+        g.CurrentCell = g(col, 0)
+        Dim p As Point = g.PointToScreen(g.GetCellDisplayRectangle(g.Columns(col).Index, row, False).Location)
+        Xdo("mousemove " & (p.X + 5) & " " & (p.Y + 5), If(ctrl, "keydown", "keyup") & " Control_L", "click 1")
         Xdo("keyup Control_L")
     End Sub
+
+    ' Types into a box and leaves it, as a person does.
+    Public Sub Key(ByVal form As String, ByVal name As String, ByVal text As String)
+        Ctl(form, name).Base.Text = text
+        Raise(Ctl(form, name).Base, "OnValidated", EventArgs.Empty)
+    End Sub
+
+    Public Function Painted(ByVal c As Control) As Bitmap
+        Painted = New Bitmap(c.Width, c.Height)
+        c.DrawToBitmap(Painted, New Rectangle(Point.Empty, c.Size))
+    End Function
 
     Private Sub Xdo(ByVal ParamArray commands As String())
         For Each c As String In commands
@@ -132,11 +144,9 @@ Public Module Helper
         ClickCell(t.Name, t.FindRow(rent), "custName", "OnCellDoubleClick")
     End Sub
 
-    ' Picks the printer and turns the preview off in 打印设置, as a person would before printing.
+    ' Turns the preview off; the seeded empty printer name leaves the default printer.
     Public Sub PrintStraight()
-        Forms("打印设置").Open()
-        Ctl("打印设置", "opToprint").Checked = False
-        Forms("打印设置").Close()
+        DataTables("YF_billSetting").ReplaceFor("itemValue", False, "item = 'opToprint'")
         Seen.UnionWith(IO.Directory.GetFiles(PdfDir))
     End Sub
 

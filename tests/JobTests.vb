@@ -6,6 +6,7 @@ Public Class JobTests
     Public Sub StartOpensMainWindowWithNoticeLinks()
         Start()
         Assert.True(Forms("工作主窗口").Opened)
+        Assert.Equal("Noto Sans CJK SC", Forms("工作主窗口").BaseForm.Font.Name)
         Assert.Equal(4, Rows("YF_setFree").Count)
         Assert.True(DataTables("YF_room").GlobalHandler.DataRowAdding)
         Assert.True(DataTables("YF_rent").GlobalHandler.BeforeShowContextMenu)
@@ -117,13 +118,19 @@ Public Class JobTests
         Assert.Equal(4, Tables("房间管理_Table1").Rows.Count)
         Assert.True(Tables("房间管理_Table1").Rows.All(Function(r) r("roomID") = rented("ID")))
         Dim g = Tables("房间管理_Table_房屋").Grid
-        g.DrawToBitmap(New Bitmap(g.Width, g.Height), New Rectangle(0, 0, g.Width, g.Height))
+        Painted(g)
         Assert.Equal("20 ㎡", g.DrawnTexts(New Point(g.Columns("roomArea").Index, 0)))
         g.CurrentCell = g(g.Columns("IsRent").Index, 0)
         Assert.False(g.BeginEdit(True))
-        g.CurrentCell = g(g.Columns("roomName").Index, 0)
-        ClickCell("房间管理_Table_房屋", 0, "roomName")
-        Assert.True(g.IsCurrentCellInEditMode)
+        Raise(g, "OnCellContentClick", New DataGridViewCellEventArgs(g.CurrentCell.ColumnIndex, 0))
+        Assert.False(CType(g.CurrentCell, IDataGridViewEditingCell).EditingCellValueChanged)
+        g.CurrentCell = g(g.Columns("roomType").Index, 0)
+        ClickCell("房间管理_Table_房屋", 0, "roomType")
+        g.EditingControl.Text = "一室一厅"
+        g.EndEdit()
+        Application.DoEvents()
+        Assert.Empty(Tables("房间管理_Table_房屋").Rows)
+        Assert.Equal("一室一厅", rented("roomType"))
     End Sub
 
     <Fact>
@@ -150,22 +157,27 @@ Public Class JobTests
         Assert.Equal({"请选择要修改的房间"}, Messages)
         Forms("房间管理").Close()
         AddRoom("一楼", "101")
-        AddRoom("二楼", "201")
+        AddRoom("二楼", "201")("roomType") = "两室一厅"
         Forms("房间管理").Open()
+        Ctl("房间管理", "Comb_房型").Value = "两室一厅"
         ClickCell("房间管理_Table_房屋", 0, "roomName", "OnCellDoubleClick")
-        Assert.Equal("101", Ctl("编辑房间", "roomName").Value)
-        Assert.Equal("一楼", Ctl("编辑房间", "楼层名称").Value)
-        Press("编辑房间", "btn_下一个")
+        Assert.Equal("201", Ctl("编辑房间", "roomName").Value)
         Assert.Equal("二楼", Ctl("编辑房间", "楼层名称").Value)
-        Ctl("编辑房间", "roomName").Value = "202"
+        Press("编辑房间", "btn_上一个")
+        Assert.Equal("一楼", Ctl("编辑房间", "楼层名称").Value)
+        Key("编辑房间", "roomName", "102")
+        Ctl("编辑房间", "楼层名称").Value = "二楼"
+        Press("编辑房间", "btn_保存")
+        Press("编辑房间", "btn_下一个")
+        Key("编辑房间", "roomName", "999")
+        Press("编辑房间", "btn_关闭")
+        Press("房间管理", "btn_新增")
+        Press("房间管理", "btn_编辑")
+        Assert.StartsWith("Syntax", Messages(1))
         Ctl("编辑房间", "楼层名称").Value = "一楼"
         Press("编辑房间", "btn_保存")
-        Press("编辑房间", "btn_上一个")
-        Ctl("编辑房间", "roomName").Value = "999"
-        Press("编辑房间", "btn_关闭")
         Reopen()
-        Assert.Equal({"101", "202"}, Rows("YF_room").Select(Function(r) r("roomName")))
-        Assert.Equal(1L, Rows("YF_room", "roomName = '202'")(0)("floorID"))
+        Assert.Equal({"102|2", "201|2", "|1"}, Rows("YF_room").Select(Function(r) r("roomName") & "|" & r("floorID")))
         Press("工作主窗口", "btn_编辑房间")
         Assert.True(Forms("编辑房间").Opened)
     End Sub
@@ -208,7 +220,7 @@ Public Class JobTests
         t.Rows(1)("freeUnit") = "元/次"
         Press("费用设置", "btn_取消")
         Reopen()
-        Assert.Equal("元", Rows("YF_setFree", "ID = 2")(0)("freeUnit"))
+        Assert.Equal({"元/次", "元/次"}, {Rows("YF_setFree", "ID = 2")(0)("freeUnit"), Rows("YF_roomFree", "freeID = 2")(0)("freeUnit")})
         Assert.True(Rows("YF_setFree", "ID = 3")(0)("IsOK"))
         User.Type = UserTypeEnum.Normal
         Forms("费用设置").Open()

@@ -27,7 +27,7 @@ Public Class LeaseTests
         Start()
         Dim r101 = AddRoom("一楼", "101")
         AddRoom("一楼", "102")
-        CheckIn(r101, "李四")
+        CheckIn(r101, "李四")("yaNo") = 2
         Ctl("工作主窗口", "TreeView1").SelectedNode = Node(0, 1)
         Assert.Equal("20 ㎡", Ctl("工作主窗口", "rent_房屋面积").Text)
         Assert.Equal("空置中", Ctl("工作主窗口", "rent_出租状态").Text)
@@ -38,6 +38,7 @@ Public Class LeaseTests
         Assert.Equal("出租中", Ctl("工作主窗口", "rent_出租状态").Text)
         Assert.Equal("李四", Ctl("工作主窗口", "rent_custName").Value)
         Assert.True(Ctl("工作主窗口", "合同续租").Enabled)
+        Assert.Equal(2.0, Ctl("工作主窗口", "rent_押").Value)
     End Sub
 
     <Fact>
@@ -51,8 +52,9 @@ Public Class LeaseTests
         Press("工作主窗口", "合同新建")
         Assert.Equal({"租户名称不可以为空", "合同租期不可以为空"}, Messages)
         Ctl("工作主窗口", "rent_outDate").Value = New Date(2027, 6, 30)
-        Ctl("工作主窗口", "rent_租金金额").Value = 1500
+        Key("工作主窗口", "rent_租金金额", "1500")
         Press("工作主窗口", "合同新建")
+        Assert.Equal("出租中", Ctl("工作主窗口", "rent_出租状态").Text)
         Reopen()
         Dim rent = Rows("YF_rent")(0)
         Assert.Equal({"王五", "在租", New Date(2027, 6, 30)}, {rent("custName"), rent("rentState"), rent("outDate")})
@@ -65,7 +67,7 @@ Public Class LeaseTests
         Start()
         CheckIn(AddRoom())
         Ctl("工作主窗口", "rent_outDate").Value = New Date(2028, 1, 31)
-        Ctl("工作主窗口", "rent_押金金额").Value = 2000
+        Key("工作主窗口", "rent_押金金额", "2000")
         Reply(DialogResult.No)
         Press("工作主窗口", "合同续租")
         Assert.Equal(New Date(2026, 12, 31), Rows("YF_rent")(0)("outDate"))
@@ -100,16 +102,20 @@ Public Class LeaseTests
         Press("工作主窗口", "btn_t出租管理_2")
         Dim box = Ctl("工作主窗口", "Drop_历史租客")
         Raise(box.Base, "OnKeyPress", New KeyPressEventArgs("1"c))
-        Assert.True(box.DroppedDown)
+        Assert.True(box.DroppedDown AndAlso box.Base.Focused)
         box.Text = "钱"
         Dim t As Table = Tables("房间历史租客_Table1")
         Assert.Equal({"钱七"}, t.Rows.Select(Function(r) r("客户姓名")))
         box.Text = "2026-01"
         Raise(box.Base, "OnKeyDown", New KeyEventArgs(Keys.Down))
         Assert.Equal(1, t.Position)
+        t.Rows(0)("ID") = 9
+        t.DataTable.Save()
         box.Text = ""
         Raise(box.Base, "OnLeave", EventArgs.Empty)
         Assert.Equal("查看历史租客", box.Value)
+        Reopen()
+        Assert.Empty(Rows("YF_rent", "ID = 9"))
     End Sub
 
     <Fact>

@@ -43,7 +43,8 @@ Public Class RuleTests
     <Fact>
     Public Sub PeriodFollowsLastChargeElseChosenLease()
         Start()
-        Dim first = CheckIn(AddRoom("一楼", "101"))
+        Dim room = AddRoom("一楼", "101")
+        Dim first = CheckIn(room)
         CheckIn(AddRoom("一楼", "102"), "吴十")("InDate") = New Date(2026, 5, 10)
         Choose(first)
         Dim t As Table = Tables("工作主窗口_ChTable")
@@ -52,6 +53,9 @@ Public Class RuleTests
         t.Rows(0)("xiaoji") = 1000
         Press("工作主窗口", "btn_收费")
         Assert.Equal({New Date(2026, 2, 2), New Date(2026, 3, 1)}, {t.Rows(0)("Startdate"), t.Rows(0)("Enddate")})
+        first("rentState") = "退租"
+        Choose(CheckIn(room, "郑一"))
+        Assert.Equal(New Date(2026, 1, 2), t.Rows(0)("Startdate"))
     End Sub
 
     <Fact>

@@ -320,7 +320,7 @@ rt("roomID") = dr("roomID")
 rt("rentID") = dr("rentID")
 rt("addDate") = dr("addDate")
 rt("ChargeType") = dr("ChargeType")
-rt("opType") = dr("ChargeType")
+rt("opType") = dr("opType")
 rt("IsHouston") = dr("IsHouston")
 ' The bill total is the sum of xiaoji over all detail rows that share this serial, so refunds
 ' stored as negatives reduce it.
@@ -381,7 +381,7 @@ row("chargeCycle")=r("chargeCycle")
 '------------------------------------------
 
 
- dr=Tb1.DataTable.Find("freeName = '"&r("freeName")&"' and roomID = "&Vars.Var("roomID"),"Enddate DESC")
+ dr=Tb1.DataTable.Find("freeName = '"&r("freeName")&"' and roomID = "&Vars.Var("roomID")&" and rentID = "&Vars.Var("rentID"),"Enddate DESC")
 If dr IsNot Nothing Then
  	startDate=dr("Enddate")
 Else
@@ -1365,6 +1365,8 @@ e.Form.Controls("rent_IDNumber").Value=db1("IDNumber")
 e.Form.Controls("rent_Tell").Value=db1("Tell")        
 e.Form.Controls("rent_InDate").Value=db1("InDate")    
 e.Form.Controls("rent_outDate").Value=db1("outDate")  
+e.Form.Controls("rent_押").Value=db1("yaNo")
+e.Form.Controls("rent_付").Value=db1("fuNo")
 End if
 Else
 e.Form.Controls("合同新建").Enabled=TRUE

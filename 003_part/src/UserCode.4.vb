@@ -55,13 +55,13 @@ Partial Public Module UserCode
 		打印文本(lines)
 	End Sub
 
-	' Page size, margins (mm), orientation, printer and preview come from YF_billSetting.
+	' Page size, margins (mm), orientation, printer and preview come from YF_billSetting; no printer name keeps the default printer.
 	Private Sub 打印文本(ByVal lines As List(Of String))
 		Dim doc As New PrintDocument
 		Dim mm = Function(item As String) CInt(Val(查询设置(item)) / 25.4 * 100)
 		Dim f As New Font("Noto Sans CJK SC", 10)
 		Dim i As Integer = 0
-		doc.PrinterSettings.PrinterName = 查询设置("PrinterName")
+		If 查询设置("PrinterName") <> "" Then doc.PrinterSettings.PrinterName = 查询设置("PrinterName")
 		doc.DefaultPageSettings.PaperSize = New PaperSize(查询设置("PaperSize"), mm("Width"), mm("Height"))
 		doc.DefaultPageSettings.Margins = New Margins(mm("LeftMargin"), mm("RightMargin"), mm("TopMargin"), mm("BottomMargin"))
 		doc.DefaultPageSettings.Landscape = CBool(查询设置("Landscape"))

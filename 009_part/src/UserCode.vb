@@ -15,7 +15,7 @@ Public Module UserCode
         Dim table2 As Foxtable.Table = Tables(e.Form.Name + "_Table_房屋")
         ' Without a current room, YF_room keeps its position.
         If table2.Current Is Nothing = False Then
-            Tables("YF_room").Position = table2.FindRow(table2.Current.DataRow)
+            Tables("YF_room").Position = Tables("YF_room").FindRow(table2.Current.DataRow)
         End If
         table2 = Nothing
 

@@ -222,6 +222,7 @@ Namespace Foxtable
         End Property
 
         Public Sub Save()
+            If Base.HasVersion(D.DataRowVersion.Proposed) Then Base.EndEdit()
             If DataTable.Adapter IsNot Nothing Then DataTable.Adapter.Update({Base}) Else Base.AcceptChanges()
         End Sub
 
@@ -409,6 +410,7 @@ Namespace Foxtable
         Public Sub Fill(ByVal sql As String, ByVal connection As String, ByVal keep As Boolean)
             Dim dt As New DataTable(Name, New D.DataTable(Name))
             dt.Load(Connections(connection), sql)
+            dt.Adapter = Nothing
             DataSource = dt
         End Sub
 

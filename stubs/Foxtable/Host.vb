@@ -79,7 +79,14 @@ Namespace Foxtable
                 Dim part As String = Path.GetFileNameWithoutExtension(f)
                 If Not Parts.ContainsKey(part) Then Parts(part) = Assembly.LoadFrom(f).GetType("UserCode")
             Next
+            RemoveHandler Application.ThreadException, AddressOf ShowError
+            AddHandler Application.ThreadException, AddressOf ShowError
             Call_(GlobalPart, "AfterOpenProject", New Object() {})
+        End Sub
+
+        ' An error raised in the grid's own code inside the message loop is shown like a handler's.
+        Private Sub ShowError(ByVal sender As Object, ByVal e As Threading.ThreadExceptionEventArgs)
+            MessageBox.Show(e.Exception.Message)
         End Sub
 
         Friend ReadOnly Property GlobalPart As String
@@ -112,13 +119,22 @@ Namespace Foxtable
 
         Friend Sub CallHandler(ByVal handler As String, ByVal e As Object)
             Dim p As String() = handler.Split(":"c)
-            If p.Length = 2 Then Call_(p(0), p(1), {e}) Else Call_(Project.DocumentElement.GetAttribute("Handlers"), handler, {e})
+            If p.Length = 2 Then Handle(p(0), p(1), e) Else Handle(Project.DocumentElement.GetAttribute("Handlers"), handler, e)
         End Sub
 
         Friend Sub FireParts(ByVal parts As IEnumerable(Of String), ByVal method As String, ByVal e As Object)
             For Each p As String In parts
-                Call_(p, method, New Object() {e})
+                Handle(p, method, e)
             Next
+        End Sub
+
+        ' The host shows what a handler throws in a message box and goes on.
+        Private Sub Handle(ByVal part As String, ByVal method As String, ByVal e As Object)
+            Try
+                Call_(part, method, New Object() {e})
+            Catch ex As Exception
+                MessageBox.Show(ex.Message)
+            End Try
         End Sub
 
         Friend Function Nz(ByVal v As Object) As Object

@@ -109,6 +109,8 @@ Namespace Foxtable.WinForm
             BaseForm.FormBorderStyle = FormBorderStyle.FixedToolWindow
             BaseForm.Location = box.Base.PointToScreen(New Point(0, box.Base.Height))
             Show()
+            box.Base.FindForm().Activate()
+            box.Base.Focus()
         End Sub
 
         Private Sub Show()
@@ -128,7 +130,7 @@ Namespace Foxtable.WinForm
         Private Sub Build()
             All.Clear()
             TopLevel.Clear()
-            BaseForm = New W.Form With {.Text = If(Def.GetAttribute("Text"), Name), .Size = New Size(Val(Def.GetAttribute("Width")), Val(Def.GetAttribute("Height")))}
+            BaseForm = New W.Form With {.Text = If(Def.GetAttribute("Text"), Name), .Size = New Size(Val(Def.GetAttribute("Width")), Val(Def.GetAttribute("Height"))), .Font = New Font("Noto Sans CJK SC", 9)}
             Dim root As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .AutoScroll = True}
             BaseForm.Controls.Add(root)
             AddChildren(Def, root, True)
@@ -227,6 +229,7 @@ Namespace Foxtable.WinForm
         Private Raw As Object
         Private Bound As String()
         Private Updating As Boolean
+        Private Typed As Boolean
 
         Public Sub New(ByVal form As Form, ByVal base As W.Control)
             Me.Form = form
@@ -253,8 +256,17 @@ Namespace Foxtable.WinForm
                 Bound = el.GetAttribute("Bind").Split("."c)
                 Dim t As Table = Tables(Bound(0))
                 AddHandler t.Source.CurrentItemChanged, AddressOf Refresh
-                AddHandler Base.Disposed, Sub() RemoveHandler t.Source.CurrentItemChanged, AddressOf Refresh
+                AddHandler t.Source.ListChanged, AddressOf Refresh
+                AddHandler Base.Disposed, Sub()
+                                              RemoveHandler t.Source.CurrentItemChanged, AddressOf Refresh
+                                              RemoveHandler t.Source.ListChanged, AddressOf Refresh
+                                          End Sub
                 Refresh()
+            End If
+            ' What the user types becomes the value once the box is left.
+            If Bound IsNot Nothing OrElse Handlers.ContainsKey("Formatting") Then
+                AddHandler Base.TextChanged, Sub() Typed = True
+                AddHandler Base.Validated, Sub() If Typed Then Value = GetValue()
             End If
         End Sub
 
@@ -320,6 +332,7 @@ Namespace Foxtable.WinForm
                     SetValue(value)
                 End If
                 If Bound IsNot Nothing AndAlso Not Updating AndAlso Tables(Bound(0)).Current IsNot Nothing Then Tables(Bound(0)).Current(Bound(1)) = value
+                Typed = False
             End Set
         End Property
 
