@@ -181,10 +181,10 @@ Namespace C1.Win.C1FlexGrid
                 e.CellStyle.Alignment = Align(col.TextAlign, e.CellStyle.Alignment)
             End If
             MyBase.OnCellPainting(e)
-            Dim a As RowColEventArgs = Args(e.RowIndex, e.ColumnIndex)
-            If a Is Nothing Then Return
-            Me(e.ColumnIndex, e.RowIndex).ErrorText = a.Row.DataRow.Base.GetColumnError(a.Col.Name)
-            Dim d As New DrawCellEventArgs(Table, a.Row, a.Col, CStr(e.FormattedValue), e.Graphics, e.CellBounds)
+            If e.RowIndex < 0 OrElse col Is Nothing Then Return
+            Dim row As Row = Table.Rows(e.RowIndex)
+            Me(e.ColumnIndex, e.RowIndex).ErrorText = row.DataRow.Base.GetColumnError(col.Name)
+            Dim d As New DrawCellEventArgs(Table, row, col, CStr(e.FormattedValue), e.Graphics, e.CellBounds)
             d.MouseHover = e.CellBounds.Contains(PointToClient(MousePosition))
             Dim text As String = d.Text
             d.Paint = Sub() e.Paint(e.ClipBounds, DataGridViewPaintParts.All)
@@ -194,7 +194,7 @@ Namespace C1.Win.C1FlexGrid
             ElseIf d.Text <> text Then
                 DrawnTexts(New Point(e.ColumnIndex, e.RowIndex)) = d.Text
                 e.Paint(e.ClipBounds, DataGridViewPaintParts.Background Or DataGridViewPaintParts.Border Or DataGridViewPaintParts.SelectionBackground)
-                TextRenderer.DrawText(e.Graphics, d.Text, e.CellStyle.Font, e.CellBounds, e.CellStyle.ForeColor, Flags(a.Col.TextAlign))
+                TextRenderer.DrawText(e.Graphics, d.Text, e.CellStyle.Font, e.CellBounds, e.CellStyle.ForeColor, Flags(col.TextAlign))
                 e.Handled = True
             End If
         End Sub
@@ -214,11 +214,12 @@ Namespace C1.Win.C1FlexGrid
             Dim cs As New DataGridViewCellStyle With {.BackColor = DefaultCellStyle.BackColor, .ForeColor = DefaultCellStyle.ForeColor, .Font = Font}
             Apply(cs, "Normal")
             Apply(cs, "GrandTotal")
+            Dim cols As ColCollection = Table.Cols
             For Each c As DataGridViewColumn In Columns
                 Dim r As Rectangle = GetColumnDisplayRectangle(c.Index, False)
                 r = New Rectangle(r.X, y, r.Width, RowTemplate.Height)
                 g.FillRectangle(New SolidBrush(cs.BackColor), r)
-                Dim col As Col = Table.Cols(c.DataPropertyName)
+                Dim col As Col = cols(c.DataPropertyName)
                 If col.GrandTotal Then
                     DrawnTexts(New Point(c.Index, RowCount)) = CStr(Table.Rows.Sum(Function(row) CDbl(If(row(col.Name), 0))))
                     TextRenderer.DrawText(g, DrawnTexts(New Point(c.Index, RowCount)), cs.Font, r, cs.ForeColor, Flags(col.TextAlign))
