@@ -44,7 +44,7 @@ Public Class ChargeTests
         Choose(CheckIn(AddRoom()))
         Assert.Equal("0000001", Ctl("工作主窗口", "流水号").Value)
         Dim rent = Fees().Rows(0)
-        Assert.Equal({New Date(2026, 1, 2), New Date(2026, 2, 1)}, {rent("Startdate"), rent("Enddate")})
+        Assert.Equal({New Date(2026, 1, 1), New Date(2026, 1, 31)}, {rent("Startdate"), rent("Enddate")})
     End Sub
 
     <Fact>

@@ -48,14 +48,14 @@ Public Class RuleTests
         CheckIn(AddRoom("一楼", "102"), "吴十")("InDate") = New Date(2026, 5, 10)
         Choose(first)
         Dim t As Table = Tables("工作主窗口_ChTable")
-        Assert.Equal(New Date(2026, 1, 2), t.Rows(0)("Startdate"))
+        Assert.Equal(New Date(2026, 1, 1), t.Rows(0)("Startdate"))
         t.Rows(0)("select") = True
         t.Rows(0)("xiaoji") = 1000
         Press("工作主窗口", "btn_收费")
-        Assert.Equal({New Date(2026, 2, 2), New Date(2026, 3, 1)}, {t.Rows(0)("Startdate"), t.Rows(0)("Enddate")})
+        Assert.Equal({New Date(2026, 2, 1), New Date(2026, 2, 28)}, {t.Rows(0)("Startdate"), t.Rows(0)("Enddate")})
         first("rentState") = "退租"
         Choose(CheckIn(room, "郑一"))
-        Assert.Equal(New Date(2026, 1, 2), t.Rows(0)("Startdate"))
+        Assert.Equal(New Date(2026, 1, 1), t.Rows(0)("Startdate"))
     End Sub
 
     <Fact>

@@ -85,7 +85,7 @@ row("项目")=" 收费情况统计 "
 End if
 
 Next
-Dim myStyle As C1.Win.C1FlexGrid.CellStyle = CurrentTable.Grid.Styles.Add("自定义的样式")
+Dim myStyle As C1.Win.C1FlexGrid.CellStyle = tb.Grid.Styles.Add("自定义的样式")
 		myStyle.ForeColor = Color.FromArgb(22,147,17)
 myStyle.Font = New Font("华文宋体",12.0f, FontStyle.Bold)
 
@@ -385,8 +385,9 @@ row("chargeCycle")=r("chargeCycle")
 If dr IsNot Nothing Then
  	startDate=dr("Enddate")
 Else
- ' With no earlier charge, the period is counted from the InDate of the chosen lease.
- startDate=	Tb2.DataTable.Find("ID = "&Vars.Var("rentID"))("InDate")
+ ' With no earlier charge, the period starts on the InDate of the chosen lease: the day before
+ ' is taken here because one day is added below.
+ startDate=	Tb2.DataTable.Find("ID = "&Vars.Var("rentID"))("InDate").AddDays(-1)
  	
 End If         
 ' Example: last Enddate is the last day of month M and chargeCycle is 3. Startdate is day 1 of
