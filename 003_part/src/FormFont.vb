@@ -3,7 +3,7 @@ Imports Foxtable
 
 Partial Public Module UserCode
 	Public Function 设置窗体字体(ByVal ParamArray Args As Object()) As Object '//本客户端方法禁止修改
-        Dim frm = DirectCast(Args(0), WinForm.Form)
+        Dim frm As WinForm.Form = Args(0)
         Dim f As New System.Drawing.Font("微软雅黑", 10)
 
         ' Only top-level controls get the shared font; names starting with "_" or "btn_" keep

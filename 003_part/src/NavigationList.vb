@@ -7,7 +7,7 @@ Partial Public Module UserCode
 		' Quotes are doubled so the module name stays inside the filter's string literal.
 		Dim module1 As String = Replace(CStr(Args(0)), "'", "''")
 		' This fills ListView2 on the main window, replacing whatever list it showed.
-		Dim ListView1 As WinForm.ListView = CType(Forms("工作主窗口").Controls("ListView2"), WinForm.ListView)
+		Dim ListView1 As WinForm.ListView = Forms("工作主窗口").Controls("ListView2")
 		ListView1.Groups.Clear()
 		ListView1.Rows.Clear()
 		ListView1.Images.Clear()

@@ -47,7 +47,7 @@ Partial Public Module UserCode
     End Function
 
 	Public Function 设置通知公告列表框(ByVal ParamArray Args As Object()) As Object '//本客户端方法禁止修改
-        Dim ListView2 As WinForm.ListView = CType(Forms("工作主窗口").Controls("ListView2"), WinForm.ListView)
+        Dim ListView2 As WinForm.ListView = Forms("工作主窗口").Controls("ListView2")
         Dim group As WinForm.ListViewGroup
         ' Clearing first lets this run again without duplicating groups, rows or icons.
         ListView2.Groups.Clear()
@@ -149,10 +149,10 @@ Partial Public Module UserCode
 	Public Function 刷新表格(ByVal ParamArray Args As Object()) As Object '//本客户端方法禁止修改
 
         With Args(0)
-            .DataTable.SysStyles("Normal").BackColor = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(255, Byte), Integer))
-            .DataTable.SysStyles("Normal").ForeColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
-            .DataTable.SysStyles("EmptyArea").BackColor = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(255, Byte), Integer))
-            .DataTable.SysStyles("Alternate").BackColor = System.Drawing.Color.FromArgb(CType(CType(235, Byte), Integer), CType(CType(248, Byte), Integer), CType(CType(255, Byte), Integer))
+            .DataTable.SysStyles("Normal").BackColor = Color.FromArgb(240, 248, 255)
+            .DataTable.SysStyles("Normal").ForeColor = Color.FromArgb(0, 0, 0)
+            .DataTable.SysStyles("EmptyArea").BackColor = Color.FromArgb(240, 248, 255)
+            .DataTable.SysStyles("Alternate").BackColor = Color.FromArgb(235, 248, 255)
             .Grid.BorderStyle = C1.Win.C1FlexGrid.Util.BaseControls.BorderStyleEnum.None
             .Grid.Styles.Normal.Border.Style = BorderStyleEnum.None   '//网格表格线形状
             .Grid.Styles.EmptyArea.Border.Style = BorderStyleEnum.None

@@ -10,7 +10,7 @@ Public Module UserCode
                 ' Only usage-billed rows open the meter-reading form.
                 If e.Row("freeType") = "用量计费" Then
                     Dim dropDownBox1 As Foxtable.WinForm.DropDownBox
-                    dropDownBox1 = CType(e.Form.Controls("业务选择"), Foxtable.WinForm.DropDownBox)
+                    dropDownBox1 = e.Form.Controls("业务选择")
                     ' Set before OpenDropDown so this form is the one shown.
                     dropDownBox1.DropFormName = "水电抄表"
                     dropDownBox1.OpenDropDown()
