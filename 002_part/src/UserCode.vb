@@ -271,7 +271,7 @@ tb1.DefaultRowHeight=38
 
 tb1.ExtendLastCol=True
 tb1.Grid.BorderStyle=C1.Win.C1FlexGrid.Util.BaseControls.BorderStyleEnum.FixedSingle
-tb1.DataTable.SysStyles("Normal").BackColor=Color.FromArgb(255,255,255)
+tb1.DataTable.SysStyles("Normal").BackColor=Color.White
  
  For Each Col As Col In tb1.Cols
 Col.TextAlign=TextAlignEnum.Left
@@ -509,9 +509,9 @@ With Dtbm
     
     	Dim Btmm As Table =Tables(e.Form.Name & "_Table_月份汇总表")
     	Btmm.DataSource=Dtbm.BuildDataSource
-    		Btmm.DataTable.SysStyles("Normal").BackColor=Color.FromArgb(255,255,255)
-    		Btmm.DataTable.SysStyles("Normal").ForeColor=Color.FromArgb(0,0,0)
-    	Btmm.DataTable.SysStyles("EmptyArea").BackColor=Color.FromArgb(255,255,255)
+    		Btmm.DataTable.SysStyles("Normal").BackColor=Color.White
+    		Btmm.DataTable.SysStyles("Normal").ForeColor=Color.Black
+    	Btmm.DataTable.SysStyles("EmptyArea").BackColor=Color.White
     		Btmm.DataTable.SysStyles("Alternate").BackColor=Color.FromArgb(252,252,252)
     		Btmm.Grid.BorderStyle =C1.Win.C1FlexGrid.Util.BaseControls.BorderStyleEnum.FixedSingle
     		Btmm.Grid.Styles.Normal.Border.Style =C1.Win.C1FlexGrid.BorderStyleEnum.Flat
@@ -722,9 +722,9 @@ With Dtbm
     
     	Dim Btmm As Table =Tables(e.Form.Name & "_Table_月份汇总表")
     	Btmm.DataSource=Dtbm.BuildDataSource
-    		Btmm.DataTable.SysStyles("Normal").BackColor=Color.FromArgb(255,255,255)
-    		Btmm.DataTable.SysStyles("Normal").ForeColor=Color.FromArgb(0,0,0)
-    	Btmm.DataTable.SysStyles("EmptyArea").BackColor=Color.FromArgb(255,255,255)
+    		Btmm.DataTable.SysStyles("Normal").BackColor=Color.White
+    		Btmm.DataTable.SysStyles("Normal").ForeColor=Color.Black
+    	Btmm.DataTable.SysStyles("EmptyArea").BackColor=Color.White
     		Btmm.DataTable.SysStyles("Alternate").BackColor=Color.FromArgb(252,252,252)
     		Btmm.Grid.BorderStyle =C1.Win.C1FlexGrid.Util.BaseControls.BorderStyleEnum.FixedSingle
     		Btmm.Grid.Styles.Normal.Border.Style =C1.Win.C1FlexGrid.BorderStyleEnum.Flat

@@ -149,9 +149,9 @@ Partial Public Module UserCode
 	Public Function 刷新表格(ByVal ParamArray Args As Object()) As Object '//本客户端方法禁止修改
 
         With Args(0)
-            .DataTable.SysStyles("Normal").BackColor = Color.FromArgb(240, 248, 255)
-            .DataTable.SysStyles("Normal").ForeColor = Color.FromArgb(0, 0, 0)
-            .DataTable.SysStyles("EmptyArea").BackColor = Color.FromArgb(240, 248, 255)
+            .DataTable.SysStyles("Normal").BackColor = Color.AliceBlue
+            .DataTable.SysStyles("Normal").ForeColor = Color.Black
+            .DataTable.SysStyles("EmptyArea").BackColor = Color.AliceBlue
             .DataTable.SysStyles("Alternate").BackColor = Color.FromArgb(235, 248, 255)
             .Grid.BorderStyle = C1.Win.C1FlexGrid.Util.BaseControls.BorderStyleEnum.None
             .Grid.Styles.Normal.Border.Style = BorderStyleEnum.None   '//网格表格线形状
