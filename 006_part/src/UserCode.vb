@@ -12,13 +12,13 @@ Public Module UserCode
                 result1 = MessageBox.Show("您确认取消该费用关联房间吗?", "提示", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                 If result1 = DialogResult.Yes Then
                     ' Removes every room link carrying this fee's ID, whatever room it belongs to.
-                    OO_00oOO.DataTables("YF_roomFree").DeleteFor("freeID = " & e.Row("ID"))
+                    DataTables("YF_roomFree").DeleteFor("freeID = " & e.Row("ID"))
                     e.Row("IsOK") = Not (e.Row("IsOK"))
                     e.Row("isUsing") = e.Row("IsOK")
                 End If
             Else
                 Dim roomList As List(Of DataRow)
-                roomList = OO_00oOO.DataTables("YF_room").Select("")
+                roomList = DataTables("YF_room").Select("")
                 Dim result1 As DialogResult
                 result1 = MessageBox.Show("您确认将该费用关联房间吗?", "提示", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                 If result1 = DialogResult.Yes Then
@@ -27,7 +27,7 @@ Public Module UserCode
 
 
                         '新增记录
-                        Dim r As Row = OO_00oOO.Tables("YF_roomFree").AddNew()
+                        Dim r As Row = Tables("YF_roomFree").AddNew()
 
                         '给各列赋值
                         r("freeID") = e.Row("ID")
