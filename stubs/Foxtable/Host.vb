@@ -6,7 +6,7 @@ Imports System.Xml
 
 Namespace Foxtable
 
-    Public Module OO_00oOO
+    Public Module Host
         Public DataTables As DataTableCollection
         Public Tables As TableCollection
         Public Forms As FormCollection
@@ -56,7 +56,7 @@ Namespace Foxtable
             If Forms IsNot Nothing Then Forms.CloseAll()
             ProjectFolder = Path.GetFullPath(folder)
             If dataFile Is Nothing Then dataFile = Path.Combine(ProjectFolder, "Data.db")
-            OO_00oOO.DataFile = dataFile
+            Host.DataFile = dataFile
             Project = New XmlDocument()
             Project.Load(Path.Combine(ProjectFolder, "Project.xml"))
             DataTables = New DataTableCollection
