@@ -763,8 +763,6 @@ With Dtbm
     	.GrandTotal=True
     	End with
     
-   Dim TB as Table = Btmm
-    
 Dim chart As WinForm.Chart
 	chart=e.Form.Controls("Chart1")
 	chart.AxisX.ClearValueLabel() 
@@ -772,7 +770,7 @@ Dim chart As WinForm.Chart
 		chart.SeriesList.Clear()
 	chart.VisualEffect = True
 	chart.ChartType=ChartTypeEnum.Doughnut
-For Each row As Row In TB.Rows
+For Each row As Row In Btmm.Rows
 ' Each fee item gets its own single-point series, so each one becomes its own doughnut segment.
 Dim Cseries As WinForm.ChartSeries = Chart.SeriesList.Add
 	
@@ -1415,9 +1413,7 @@ With bd
     
     End With 
     
-    Dim Table1=Tables(e.Form.Name & "_Table_流水表")
-    	
-    	Dim Tb As Table=Table1
+    	Dim Tb As Table=Tables(e.Form.Name & "_Table_流水表")
     
     Tb.DataSource=bd.BuildDataSource
   Tb.Sort="addDate DESC,Serial DESC"
