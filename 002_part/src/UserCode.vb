@@ -433,16 +433,16 @@ End if
 dtb = Nothing
 End Sub
 Public  Sub AhbsX4Rz3ffE52CTp(ByVal e As Foxtable.ControlEventArgs)
-Dim TJ_区域 As WinForm.DropDownBox=e.Sender
-If TJ_区域.DroppedDown Then
+Dim drp As WinForm.DropDownBox=e.Sender
+If drp.DroppedDown Then
 Dim dtb As Table=Tables("房间历史租客_Table1")
- If TJ_区域.Text="" Then
+ If drp.Text="" Then
     	dtb.Filter="ID = -1"
     Else            
    
 ' Single quotes are doubled so typed text stays inside the Like pattern; empty text hides every
 ' row with ID = -1.
-Dim Str1 As String="'%"&TJ_区域.Text.Replace("'","''")&"%'"     
+Dim Str1 As String="'%"&drp.Text.Replace("'","''")&"%'"     
 dtb.Filter="客户姓名 Like "&Str1 &" Or 联系电话 Like "&Str1 &        
    				 " Or 入住日期 Like "&Str1 &           
    				 " Or 退房日期 Like "&Str1       
@@ -532,8 +532,6 @@ With Dtbm
     	For i= 0 To A.Length- 1
     		p=Btmm.AddNew
     p("月份")="  "&A(i)
-    ' The 十月份 and 十一月份 cases both declare Date102 and Date103; each Case block has its own scope,
-    ' so the names do not clash.
     Select Case(A(i))
     Case("一月份")
     		Dim Date12 as Date=New Date(Year,1,1)
@@ -600,17 +598,17 @@ With Dtbm
     
     
     Case("十一月份")
-    		Dim Date102 as Date=New Date(Year,11,1)
+    		Dim Date112 as Date=New Date(Year,11,1)
     
-    		Dim Date103 as Date=New Date(Year,11,Date.DaysInMonth(Year,11))
-             p("汇总")=Datatables("YF_ChargeDetails").Compute("sum(xiaoji)","addDate >= #"& Date102 &" # and addDate <= #"&Date103 &"#")
+    		Dim Date113 as Date=New Date(Year,11,Date.DaysInMonth(Year,11))
+             p("汇总")=Datatables("YF_ChargeDetails").Compute("sum(xiaoji)","addDate >= #"& Date112 &" # and addDate <= #"&Date113 &"#")
    
     
     Case("十二月份")
-    		Dim Date112 as Date=New Date(Year,12,1)
+    		Dim Date122 as Date=New Date(Year,12,1)
     
-    		Dim Date113 as Date=New Date(Year,12,Date.DaysInMonth(Year,12))
-            p("汇总")=Datatables("YF_ChargeDetails").Compute("sum(xiaoji)","addDate >= #"& Date112 &" # and addDate <= #"&Date113 &"#")
+    		Dim Date123 as Date=New Date(Year,12,Date.DaysInMonth(Year,12))
+            p("汇总")=Datatables("YF_ChargeDetails").Compute("sum(xiaoji)","addDate >= #"& Date122 &" # and addDate <= #"&Date123 &"#")
    
 End Select
 	
@@ -744,14 +742,14 @@ With Dtbm
     	Year= Sx_rq.Split(" ")(0)
     	' One row is added per enabled fee item (IsOK = 1), holding that item's total for the
     	' whole selected year.
-    	For each Rows As DataRow In DataTables("YF_setFree").Select(" IsOK = 1")
+    	For each r As DataRow In DataTables("YF_setFree").Select(" IsOK = 1")
     		Dim p As Row=Btmm.AddNew 
-    		p("费用项目")=Rows("freeName") 
+    		p("费用项目")=r("freeName") 
     
     Dim Date12 as Date=New Date(Year,1,1)
     
     		Dim Date13 as Date=New Date(Year,12,Date.DaysInMonth(Year,12))
-   p("汇总")= Datatables("YF_ChargeDetails").Compute("sum(xiaoji)","addDate >= #"& Date12 &" # and addDate <= #"&Date13 &"# and freeName = '"&Rows("freeName")&"'")
+   p("汇总")= Datatables("YF_ChargeDetails").Compute("sum(xiaoji)","addDate >= #"& Date12 &" # and addDate <= #"&Date13 &"# and freeName = '"&r("freeName")&"'")
    
    
    Next
@@ -999,35 +997,35 @@ Exit sub
 end if
 ' All selected rows are checked before any is written, so one zero subtotal stops the whole bill
 ' and nothing is saved.
-For each Rows As DataRow In dt2.Select("select = 1")
-	If Rows("xiaoji") = 0 Then
-		MessageBox.Show(Rows("freeName")&"的费用为零!")
+For each r As DataRow In dt2.Select("select = 1")
+	If r("xiaoji") = 0 Then
+		MessageBox.Show(r("freeName")&"的费用为零!")
 		Return
 	end if
 Next
-For each Rows As DataRow In dt2.Select("select = 1")
+For each r As DataRow In dt2.Select("select = 1")
 Dim row As Row = dt1.AddNew()
 ' Every row of this bill gets the same serial, which is how the ledger view groups them into one
 ' bill with a summed total.
 row("Serial")=e.Form.Controls("流水号").Value
-row("roomID")=Rows("roomID")
-row("rentID")=Rows("rentID")
-row("freeType")=Rows("freeType")
-row("freeName")=Rows("freeName")
+row("roomID")=r("roomID")
+row("rentID")=r("rentID")
+row("freeType")=r("freeType")
+row("freeName")=r("freeName")
 row("ChargeType")="房租"
-row("price")=Rows("Price")
-row("shuliang")=Rows("shuliang")
+row("price")=r("Price")
+row("shuliang")=r("shuliang")
 ' The voucher type sets the sign: with 收 the subtotal is stored as is and booked as 收入; with any
 ' other value it is negated and booked as 支出, so 300 becomes -300.
-row("xiaoji")=Rows("xiaoji")*iif(e.Form.Controls("free_凭证字").Value="收",1,-1)
+row("xiaoji")=r("xiaoji")*iif(e.Form.Controls("free_凭证字").Value="收",1,-1)
 row("payment")=e.Form.Controls("付款方式").Value
 row("opType")=iif(e.Form.Controls("free_凭证字").Value="收","收入","支出")
 row("IsHouston")=1
 row("addDate")=e.Form.Controls("收费日期").Value
 
-row("beizhu")=Rows("beizhu")
-row("Startdate")=Rows("Startdate")
-row("Enddate")=Rows("Enddate")
+row("beizhu")=r("beizhu")
+row("Startdate")=r("Startdate")
+row("Enddate")=r("Enddate")
 row("State")="正常"
 row.Save
 
@@ -1085,18 +1083,18 @@ Dim row as Row
 Dim row1 As Row = Tables("YF_room").AddNew
 If row1 Is Nothing Then Exit Sub
 Dim dtb As List(Of DataRow)= DataTables("YF_setFree").Select("IsOK = 1")
-For Each Rows As DataRow In dtb
+For Each r As DataRow In dtb
 ' A new room gets one fee row per enabled fee template, copying its price, unit, mode and cycle.
 row = Tables("YF_roomFree").AddNew
-row("freeID") = Rows("ID")
+row("freeID") = r("ID")
 row("roomID") = row1("ID")
-row("freeName") = Rows("freeName")
-row("freePrice") = Rows("freePrice")
-row("freeUnit") = Rows("freeUnit")
-row("freeMode") = Rows("freeMode")
-row("precision") = Rows("precision")
-row("chargeCycle") = Rows("chargeCycle")
-row("isUsing") = Rows("isUsing")
+row("freeName") = r("freeName")
+row("freePrice") = r("freePrice")
+row("freeUnit") = r("freeUnit")
+row("freeMode") = r("freeMode")
+row("precision") = r("precision")
+row("chargeCycle") = r("chargeCycle")
+row("isUsing") = r("isUsing")
 Next
 
 End Sub

@@ -7,24 +7,24 @@ Partial Public Module UserCode
 		' Quotes are doubled so the module name stays inside the filter's string literal.
 		Dim module1 As String = Replace(CStr(Args(0)), "'", "''")
 		' This fills ListView2 on the main window, replacing whatever list it showed.
-		Dim ListView1 As WinForm.ListView = Forms("工作主窗口").Controls("ListView2")
-		ListView1.Groups.Clear()
-		ListView1.Rows.Clear()
-		ListView1.Images.Clear()
-		ListView1.Images.LargeSize = New Size(32, 32)
-		ListView1.Images.AddLargeImage("Refrence.ico", "Refrence.ico")
-		ListView1.Images.AddLargeImage("ExcelReport32.ico", "ExcelReport32.ico")
-		ListView1.Images.AddLargeImage("FromExcel32.ico", "FromExcel32.ico")
+		Dim ListView2 As WinForm.ListView = Forms("工作主窗口").Controls("ListView2")
+		ListView2.Groups.Clear()
+		ListView2.Rows.Clear()
+		ListView2.Images.Clear()
+		ListView2.Images.LargeSize = New Size(32, 32)
+		ListView2.Images.AddLargeImage("Refrence.ico", "Refrence.ico")
+		ListView2.Images.AddLargeImage("ExcelReport32.ico", "ExcelReport32.ico")
+		ListView2.Images.AddLargeImage("FromExcel32.ico", "FromExcel32.ico")
 		For Each Key As String In Nav.GetValues("groupName","Module = '" & module1 & "' and IsOpen = 1", "")
 
-			With ListView1.Groups.Add
+			With ListView2.Groups.Add
 				.Name = Key
 				.Text = Key
 			End With
 		Next
 		' Group names come from the same filter, so each row finds its group.
 		For Each r As Foxtable.DataRow In Nav.Select("Module = '" & module1 & "'" & " " & " and IsOpen = 1 ", "grounpSort")
-			With ListView1.Rows.Add
+			With ListView2.Rows.Add
 				.Name = r("MName")
 				.Text = r("Title")
 				.Group = r("groupName")
