@@ -41,7 +41,7 @@ End Sub
 Public Sub PrepareEdit(ByVal e As RowColEventArgs)
 	Select Case e.Col.Name
 		' These cells cannot be edited in the grid.
-		Case "Serial","print","heji","ChargeType","ChargeType","IsHouston"
+		Case "Serial","print","heji","ChargeType","IsHouston"
 			e.Cancel = True
 	End Select
 End Sub
