@@ -1,7 +1,7 @@
 Imports Foxtable
 Imports Xunit
 
-Public Class JobTests
+Public Class MainWindowAndSetupTests
     <Fact>
     Public Sub StartOpensMainWindowWithNoticeLinks()
         Start()
